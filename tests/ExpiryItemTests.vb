@@ -48,7 +48,7 @@ Public Class ExpiryItemTests
     End Function
 
     ''' <summary>Show, as the browser's button does: an asynchronous postback of the last answer's fields.</summary>
-    Private Function Show(ByVal days As String) As String
+    Private Sub Show(ByVal days As String)
         Dim form As New Dictionary(Of String, String) From {
             {Regex.Match(answer, "_initialize\('(\w+)'").Groups(1).Value, "Updatepanel3|btnShow"}, {"__EVENTTARGET", "btnShow"}, {"__EVENTARGUMENT", ""},
             {"__VIEWSTATE", Field("__VIEWSTATE")}, {"__EVENTVALIDATION", Field("__EVENTVALIDATION")}, {"__ASYNCPOST", "true"},
@@ -56,13 +56,11 @@ Public Class ExpiryItemTests
         Dim request As New HttpRequestMessage(HttpMethod.Post, PageUrl) With {.Content = New FormUrlEncodedContent(form)}
         request.Headers.Add("X-MicrosoftAjax", "Delta=true")
         answer = client.SendAsync(request).Result.Content.ReadAsStringAsync().Result
-        Return answer
-    End Function
+    End Sub
 
-    Private Function Open() As String
+    Private Sub Open()
         answer = client.GetStringAsync(PageUrl).Result
-        Return answer
-    End Function
+    End Sub
 
     <Fact>
     Public Sub OpenPutsTodayInTheHiddenDate()
