@@ -33,11 +33,10 @@ http {
 }
 CONF
 fastcgi-mono-server4 /applications=/:"$root/src" /socket=tcp:127.0.0.1:9000 &
-trap 'kill %1; nginx -c /tmp/expiryitem/nginx.conf -s stop' EXIT
+trap 'kill %1; nginx -c /tmp/expiryitem/nginx.conf -s stop; [ "$1" != test ] || service postgresql stop' EXIT
 nginx -c /tmp/expiryitem/nginx.conf
 until (exec 3<>/dev/tcp/127.0.0.1/9000) 2>/dev/null; do sleep 1; done
 if [ "$1" = test ]; then
-    trap 'kill %1; nginx -c /tmp/expiryitem/nginx.conf -s stop; service postgresql stop' EXIT
     dotnet test tests
 else
     wait
