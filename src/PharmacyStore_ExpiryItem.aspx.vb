@@ -79,7 +79,7 @@ Partial Class PharmacyStore_ExpiryItem
                     ' Batch number and expiry date are shown only for categories flagged "Y";
                     ' other rows leave both cells blank.
                     sbdlData.AppendLine("<td style='width:8%;'>" & Server.HtmlEncode(Convert.ToString(IIf(row("MCC_BATCHRQD") = "Y", row("ITC_BATCHNO"), ""))) & "</td>")
-                    sbdlData.AppendLine("<td style='width:6%;'>" & If(row("MCC_BATCHRQD") = "Y", New GenFunction().GetDateString(CDate(row("ITD_EXPDATE")), "dd/MM/yyyy"), "") & "</td>")
+                    sbdlData.AppendLine("<td style='width:6%;'>" & If(row("MCC_BATCHRQD") = "Y" AndAlso Not IsDBNull(row("ITD_EXPDATE")), New GenFunction().GetDateString(CDate(row("ITD_EXPDATE")), "dd/MM/yyyy"), "") & "</td>")
                     ' With decimalCount 2, a quantity of 12.5 shows as 12.50.
                     sbdlData.AppendLine("<td style='width:5%;text-align:right;padding-right:10px;'>" & FormatNumber(row("ITN_QTY"), Convert.ToInt32(decimalCount)) & "</td>")
                     sbdlData.AppendLine("<td style='width:4%;'>" & Server.HtmlEncode(Convert.ToString(row("ITC_PURTYPE"))) & "</td>")

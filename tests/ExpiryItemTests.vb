@@ -20,7 +20,8 @@ Public Class ExpiryItemTests
                 ('Gauze', 'B3', @today + 2, 1, 'NOS', 3, 'TN', 'TM', 'TS2'),
                 ('Within item', 'B4', @today + 10, 2, 'BOX', 1.25, 'TY', 'TM', 'TS2'),
                 ('Beyond item', 'B5', @today + 30, 1, 'BOX', 1, 'TY', 'TM', 'TS1'),
-                ('Other hospital item', 'B6', @today + 1, 1, 'BOX', 1, 'TY', 'TM', 'TS3')")
+                ('Other hospital item', 'B6', @today + 1, 1, 'BOX', 1, 'TY', 'TM', 'TS3'),
+                ('Undated item', 'B7', NULL, 1, 'BOX', 1, 'TY', 'TM', 'TS2')")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -77,9 +78,10 @@ Public Class ExpiryItemTests
         Assert.Equal({"1|TABT|Expired item|Maker|B1|" & Day(-5) & "|4.00|STRIP|2.50|10.00|Store One",
                       "2|TABT|Today item|Maker|B2|" & Day(0) & "|12.50|STRIP|18.40|230.00|Store One",
                       "3|SURT|Gauze|Maker|||1.00|NOS|3.00|3.00|Store Two",
-                      "4|TABT|Within item|Maker|B4|" & Day(10) & "|2.00|BOX|1.25|2.50|Store Two"}, rows)
+                      "4|TABT|Within item|Maker|B4|" & Day(10) & "|2.00|BOX|1.25|2.50|Store Two",
+                      "5|TABT|Undated item|Maker|B7||1.00|BOX|1.00|1.00|Store Two"}, rows)
         ' On the day, already expired, later, total.
-        Assert.Equal({"1", "1", "2", "4"}, Regex.Matches(answer, "SummaryCount'>(\d+)<").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
+        Assert.Equal({"1", "1", "2", "5"}, Regex.Matches(answer, "SummaryCount'>(\d+)<").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
     End Sub
 
     <Fact>
@@ -98,6 +100,6 @@ Public Class ExpiryItemTests
         Assert.Equal("Expired item", items("Expired", "H1", ""))
         Assert.Equal("Today item,Gauze,Within item", items("Expiry", "H1", ""))
         Assert.Equal("Other hospital item", items("All", "TH", ""))
-        Assert.Equal("Gauze,Within item", items("All", "H1", "TS2"))
+        Assert.Equal("Gauze,Within item,Undated item", items("All", "H1", "TS2"))
     End Sub
 End Class
