@@ -18,13 +18,13 @@ Partial Class PharmacyStore_ExpiryItem
     Public Shared decimalCount As Decimal = 2
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Not IsPostBack Then
-            Dim HoDto As New HospitalDto
+            Dim HoDto As HospitalDto
             Dim HoBLL As New HospitalBLL
             Dim Crit As New Criteria
             ' Expects at least one hospital record; the first one supplies the decimal places used
             ' for quantity, rate and amount.
             HoDto = HoBLL.Retrieve(Crit).ElementAtOrDefault(0)
-            decimalCount = Convert.ToDecimal(HoDto.HospitalDecimal)
+            decimalCount = HoDto.HospitalDecimal
             ' Set only on first load; on postback the hidden field keeps this date. It is parsed
             ' back with the same "dd/MM/yyyy" format, so the click filters on the day the page was
             ' opened.
@@ -79,7 +79,7 @@ Partial Class PharmacyStore_ExpiryItem
                     ' Batch number and expiry date are shown only for categories flagged "Y";
                     ' other rows leave both cells blank.
                     sbdlData.AppendLine("<td style='width:8%;'>" & Server.HtmlEncode(Convert.ToString(IIf(row("MCC_BATCHRQD") = "Y", row("ITC_BATCHNO"), ""))) & "</td>")
-                    sbdlData.AppendLine("<td style='width:6%;'>" & If(row("MCC_BATCHRQD") = "Y" AndAlso Not IsDBNull(row("ITD_EXPDATE")), New GenFunction().GetDateString(CDate(row("ITD_EXPDATE")), "dd/MM/yyyy"), "") & "</td>")
+                    sbdlData.AppendLine("<td style='width:6%;'>" & If(row("MCC_BATCHRQD") = "Y" AndAlso Not IsDBNull(row("ITD_EXPDATE")), genfunc.GetDateString(CDate(row("ITD_EXPDATE")), "dd/MM/yyyy"), "") & "</td>")
                     ' With decimalCount 2, a quantity of 12.5 shows as 12.50.
                     sbdlData.AppendLine("<td style='width:5%;text-align:right;padding-right:10px;'>" & FormatNumber(row("ITN_QTY"), Convert.ToInt32(decimalCount)) & "</td>")
                     sbdlData.AppendLine("<td style='width:4%;'>" & Server.HtmlEncode(Convert.ToString(row("ITC_PURTYPE"))) & "</td>")
