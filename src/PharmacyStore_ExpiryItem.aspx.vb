@@ -106,8 +106,8 @@ Partial Class PharmacyStore_ExpiryItem
                     ' The three summary counts split rows by ITD_EXPDATE against dtDate as equal,
                     ' earlier and later. Rows with a null expiry date match none of them, so the
                     ' three can add up to less than the total.
-                    Dim rowTodayExpirty As DataRow() = dt.[Select]("ITD_EXPDATE='" & dtDate & "'")
-                    icount = rowTodayExpirty.Length
+                    Dim expiryRows As DataRow() = dt.[Select]("ITD_EXPDATE='" & dtDate & "'")
+                    icount = expiryRows.Length
                 End If
             End If
             sbdlData.AppendLine("     	<div class='SummaryCount'>" & icount & "</div>")
@@ -118,8 +118,8 @@ Partial Class PharmacyStore_ExpiryItem
             If Not IsNothing(dt) Then
                 If dt.Rows.Count > 0 Then
 
-                    Dim rowTodayExpirty As DataRow() = dt.[Select]("ITD_EXPDATE<'" & dtDate & "'")
-                    icount = rowTodayExpirty.Length
+                    Dim expiryRows As DataRow() = dt.[Select]("ITD_EXPDATE<'" & dtDate & "'")
+                    icount = expiryRows.Length
                 End If
             End If
             sbdlData.AppendLine("     <div class='SummaryMain'>                                        ")
@@ -131,8 +131,8 @@ Partial Class PharmacyStore_ExpiryItem
             If Not IsNothing(dt) Then
                 If dt.Rows.Count > 0 Then
 
-                    Dim rowTodayExpirty As DataRow() = dt.[Select]("ITD_EXPDATE>'" & dtDate & "'")
-                    icount = rowTodayExpirty.Length
+                    Dim expiryRows As DataRow() = dt.[Select]("ITD_EXPDATE>'" & dtDate & "'")
+                    icount = expiryRows.Length
                 End If
             End If
             sbdlData.AppendLine("     <div class='SummaryMain'>                                        ")
